@@ -11,10 +11,7 @@ Public Class clsCommDB
 
     '請求書Ｎｏ採番(SAIBAN の KBN 999 の SEQ に 1 を足す)
     Public Function pfcGetSeikySEQ_999() As Integer
-        Using cmd As New Npgsql.NpgsqlCommand("UPDATE SAIBAN SET SEQ = SEQ + 1 WHERE KBN = @KBN RETURNING SEQ", mcnnMate)
-            cmd.Parameters.AddWithValue("KBN", 999)
-            mintSeikySEQ_999 = cmd.ExecuteScalar()
-        End Using
+        mintSeikySEQ_999 = fncGetTable(mcnnMate, "UPDATE SAIBAN SET SEQ = SEQ + 1 WHERE KBN = @P0 RETURNING SEQ", 999).Rows(0)("SEQ")
         Return mintSeikySEQ_999
     End Function
 
