@@ -526,10 +526,13 @@ Public Class rptBill
 
         ' A change of SKUBN_CD starts a new invoice. It draws the next number, stores the category
         ' codes GroupHeader1_Format reads, and restarts the count at 11 for the header block. The
-        ' -1 starting value makes the first row always take this branch.
+        ' -1 starting value makes the first row always take this branch; the first invoice keeps
+        ' the number drawn in DataInitialize.
         If mlngOldSKUBN_CD <> CLng(mRow_Main("SKUBN_CD")) Then
-            gobjCommDB.pfcGetSeikySEQ_999()
-            mintSeikySEQ = gobjCommDB.mintSeikySEQ_999
+            If mlngOldSKUBN_CD <> -1 Then
+                gobjCommDB.pfcGetSeikySEQ_999()
+                mintSeikySEQ = gobjCommDB.mintSeikySEQ_999
+            End If
 
             mintSKUBN1 = mRow_Main("SKUBN1")
             mintSKUBN2 = mRow_Main("SKUBN2")

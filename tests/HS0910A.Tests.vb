@@ -47,10 +47,10 @@ Public Class HS0910ATests
     Public Sub 入金印字ありで請求書を印刷する()
         Dim strPage() As String = fnc印刷(True)
 
-        '請求先コードごとに改ページし、それぞれの請求書Ｎｏ(DataInitialize と各請求書で採番)
+        '請求先コードごとに改ページし、請求書Ｎｏは欠番なく続く(最初は DataInitialize で採番した番号)
         Assert.Equal(2, strPage.Length)
-        Assert.Contains("PageHeader: txtYMD=2026年11月01日  txtPage=1  txtSEIKYSEQ=2", strPage(0))
-        Assert.Contains("PageHeader: txtYMD=2026年11月01日  txtPage=2  txtSEIKYSEQ=3", strPage(1))
+        Assert.Contains("PageHeader: txtYMD=2026年11月01日  txtPage=1  txtSEIKYSEQ=1", strPage(0))
+        Assert.Contains("PageHeader: txtYMD=2026年11月01日  txtPage=2  txtSEIKYSEQ=2", strPage(1))
         '会社・口座・請求先・分類名と請求書の計
         Assert.Contains("GroupHeader1: txtKYAKU_ZIPCD=〒150-0001  txtSKUBN1_NM=黒  txtSKUBN2_NM=S  txtSKUBN3_NM=春夏  txtNM=株式会社見本商事  txtADDR1=東京都千代田区丸の内1-1  txtADDR2=見本ビル3F  txtFAX=FAX.03-1234-5679  txtSKUBN_CD=1  txtTEL=TEL.03-1234-5678  txtKYAKU_ADDR1=東京都渋谷区神宮前1-2  txtKYAKU_ADDR2=見本マンション101  txtSumURI=7,800  txtBank=見本銀行 本店  txtBankID=普通 1234567  txtSumKURI=3,100  txtSumNYU=13,000  txtSumZENZAN=16,100  txtSumZAN=11,600  txtZIP=〒100-0005  txtSumTAX=700", strPage(0))
         Assert.Contains("txtKYAKU_ADDR1=大阪府大阪市北区梅田3-4  txtSumURI=2,600", strPage(1))
@@ -94,8 +94,8 @@ Public Class HS0910ATests
     Public Sub 請求書Ｎｏは実行ごとに続く()
         fnc印刷(True)
         Dim strPage() As String = fnc印刷(True)
-        Assert.Contains("txtSEIKYSEQ=5", strPage(0))
-        Assert.Contains("txtSEIKYSEQ=6", strPage(1))
+        Assert.Contains("txtSEIKYSEQ=3", strPage(0))
+        Assert.Contains("txtSEIKYSEQ=4", strPage(1))
     End Sub
 
     <Fact>
