@@ -47,7 +47,7 @@ Public Class rptBill
     ''' <summary>
     ''' -1 so the first row always counts as a new customer.
     ''' </summary>
-    Private mintOldKYAKU_CD As Long = -1
+    Private mlngOldKYAKU_CD As Long = -1
     ''' <summary>
     ''' Estimated lines used on the page. It is 11 after an invoice header, plus 3 per customer and
     ''' 1 per shown detail, and goes back to 0 at 36.
@@ -516,13 +516,13 @@ Public Class rptBill
 
         '当ページの最終顧客の明細の下に　当月計、前月繰り越し、の計５行を含めて３行が
         '収まらない場合、改ページしておく
-        If mintOldKYAKU_CD <> CLng(Fields("KYAKU_CD").Value) Then
+        If mlngOldKYAKU_CD <> CLng(Fields("KYAKU_CD").Value) Then
             mintOldSDate = -1
             mintLineCount = mintLineCount + 3
 
         End If
 
-        mintOldKYAKU_CD = Fields("KYAKU_CD").Value
+        mlngOldKYAKU_CD = Fields("KYAKU_CD").Value
 
         ' A change of SKUBN_CD starts a new invoice. It draws the next number, stores the category
         ' codes GroupHeader1_Format reads, and restarts the count at 11 for the header block. The
