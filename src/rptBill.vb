@@ -388,13 +388,13 @@ Public Class rptBill
                 ' KKUBN 0 and 1 get an account type prefix. Any other value prints the number
                 ' alone.
                 If .mudtTENPO(intI).mintKKUBN = 0 Then
-                    txtBankID.Text = "普通 " & (.mudtTENPO(intI).mlngFKOZA).ToString
+                    txtBankID.Text = "普通 " & .mudtTENPO(intI).mlngFKOZA.ToString
 
                 ElseIf .mudtTENPO(intI).mintKKUBN = 1 Then
-                    txtBankID.Text = "当座 " & (.mudtTENPO(intI).mlngFKOZA).ToString
+                    txtBankID.Text = "当座 " & .mudtTENPO(intI).mlngFKOZA.ToString
 
                 Else
-                    txtBankID.Text = "" & (.mudtTENPO(intI).mlngFKOZA).ToString
+                    txtBankID.Text = .mudtTENPO(intI).mlngFKOZA.ToString
                 End If
 
             End If
